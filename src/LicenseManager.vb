@@ -12,8 +12,8 @@ Imports System.Management
 ''' </summary>
 Public Class LicenseManager
 
-    Private Const API_CHECK As String = "https://licensing.example/api/check_license.php"
-    Private Const API_ACTIVATE As String = "https://licensing.example/api/activate_license.php"
+    Private ReadOnly API_CHECK As String = If(Environment.GetEnvironmentVariable("TBMLOG_LICENSE_SERVER"), "https://licensing.example/api") & "/check_license.php"
+    Private ReadOnly API_ACTIVATE As String = If(Environment.GetEnvironmentVariable("TBMLOG_LICENSE_SERVER"), "https://licensing.example/api") & "/activate_license.php"
     Private Const REG_KEY As String = "SOFTWARE\TotalBattle_ML"
     Private Const REG_LAST_CHECK As String = "last_online_check"
 

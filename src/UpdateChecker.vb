@@ -5,10 +5,10 @@ Imports System.Reflection
 Imports System.Security.Cryptography
 
 Public Class UpdateChecker
-    Private Const UPDATE_URL As String = "https://updates.example/Update/version.json"
+    Private Shared ReadOnly UPDATE_URL As String = If(Environment.GetEnvironmentVariable("TBMLOG_UPDATE_SERVER"), "https://updates.example") & "/Update/version.json"
     Private Const DOWNLOAD_URL As String = "https://updates.example/Update/TBMlog.exe"
     Private Shared ReadOnly CURRENT_VERSION As New Version("1.0.0.0")
-    Private Shared ReadOnly HttpClient As New HttpClient()
+    Private Shared ReadOnly HttpClient As New HttpClient() With {.Timeout = TimeSpan.FromSeconds(10)}
 
     Public Structure UpdateInfo
         Property Version As String
@@ -25,7 +25,6 @@ Public Class UpdateChecker
     ''' </summary>
     Public Shared Async Function CheckForUpdateAsync() As Task(Of UpdateInfo?)
         Try
-            HttpClient.Timeout = TimeSpan.FromSeconds(10)
             Dim response As String = Await HttpClient.GetStringAsync(UPDATE_URL)
             Dim info As UpdateInfo = JsonSerializer.Deserialize(Of UpdateInfo)(response)
 

@@ -39,4 +39,67 @@ Public Class MainForm
             End If
         End Using
     End Sub
+
+    Private Async Sub MainForm_Shown(sender As Object, e As EventArgs) Handles Me.Shown
+        If _settings.CheckForUpdatesOnStartup Then
+            Await RunUpdateCheckAsync(False)
+        End If
+    End Sub
+
+    Private Async Sub CheckUpdate_Click(sender As Object, e As EventArgs) Handles CheckUpdate.Click
+        Await RunUpdateCheckAsync(True)
+    End Sub
+
+    ''' <summary>
+    ''' Offers a newer version and, on Yes, downloads it with a progress dialog and starts its
+    ''' installer. "No update" is reported only when asked for, so the check at start stays quiet.
+    ''' </summary>
+    Private Async Function RunUpdateCheckAsync(reportNoUpdate As Boolean) As Task
+        Dim info As UpdateChecker.UpdateInfo? = Await UpdateChecker.CheckForUpdateAsync()
+        If Not info.HasValue Then
+            If reportNoUpdate Then
+                MessageBox.Show(Me, Translations.T("msg_no_update"), Translations.T("title_no_update"),
+                                MessageBoxButtons.OK, MessageBoxIcon.Information)
+            End If
+            Return
+        End If
+
+        Dim update As UpdateChecker.UpdateInfo = info.Value
+        Dim question As String
+        If update.IsCritical Then
+            question = Translations.T("msg_critical_update", {update.Version}) & vbCrLf & vbCrLf &
+                       Translations.T("msg_security_fixes") & vbCrLf & vbCrLf &
+                       Translations.T("changes") & ":" & vbCrLf & update.ReleaseNotes & vbCrLf & vbCrLf &
+                       Translations.T("msg_install_now")
+        Else
+            question = Translations.T("msg_update_available", {update.Version}) & vbCrLf & vbCrLf &
+                       Translations.T("changes") & ":" & vbCrLf & update.ReleaseNotes & vbCrLf & vbCrLf &
+                       Translations.T("msg_update_now")
+        End If
+
+        If MessageBox.Show(Me, question,
+                           Translations.T(If(update.IsCritical, "title_critical_update", "title_update")),
+                           MessageBoxButtons.YesNo,
+                           If(update.IsCritical, MessageBoxIcon.Warning, MessageBoxIcon.Information)) <> DialogResult.Yes Then
+            Return
+        End If
+
+        Try
+            Dim setupPath As String
+            Using progressDialog As New ProgressDialog()
+                progressDialog.Show(Me)
+                setupPath = Await UpdateChecker.DownloadUpdateAsync(update,
+                    Sub(percent)
+                        progressDialog.SetProgress(percent)
+                        progressDialog.SetStatus($"{Translations.T("downloaded")}: {percent} %")
+                    End Sub)
+            End Using
+
+            MessageBox.Show(Me, Translations.T("msg_download_complete"), Translations.T("title_install_ready"),
+                            MessageBoxButtons.OK, MessageBoxIcon.Information)
+            UpdateChecker.InstallUpdate(setupPath)
+        Catch ex As Exception
+            MessageBox.Show(Me, ex.Message, Translations.T("title_error"), MessageBoxButtons.OK, MessageBoxIcon.Error)
+        End Try
+    End Function
 End Class

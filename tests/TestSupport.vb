@@ -11,7 +11,9 @@ Imports System.Runtime.ExceptionServices
 Public Module TestSupport
     Public Const LicensePort As Integer = 18765
     Public Const UpdatePort As Integer = 18766
-    Public ReadOnly PublishedFile As String = Path.Combine(Path.GetTempPath(), "published_setup.exe")
+    ''' <summary>A folder of the temporary HOME for a test's own files, emptied before each test.</summary>
+    Public ReadOnly TestFolder As String = Path.Combine(Environment.GetEnvironmentVariable("HOME"), "test files")
+    Public ReadOnly PublishedFile As String = Path.Combine(TestFolder, "published_setup.exe")
     Public ReadOnly SettingsFile As String = Path.Combine(
         Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "VALLAVIO_TotalBattle", "settings.bin")
 
@@ -128,13 +130,13 @@ Public Class Dialogs
                     Dim text = dialog.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dialog)
                     Messages.Add($"{dialog.Text}: {text}")
                     Dim button As Button = If(buttons.FirstOrDefault(Function(b) b.Text = Answer), buttons.First())
-                    button.PerformClick()
+                    dialog.BeginInvoke(New Action(AddressOf button.PerformClick))
                 Case "DialogForm"
                     _answered.Add(dialog)
                     Dim label = dialog.Controls.OfType(Of Label)().First(Function(l) l.Text = "File name:")
                     dialog.Controls.OfType(Of ComboBox)().Where(Function(c) c.GetType() Is GetType(ComboBox)).
                         OrderBy(Function(c) Math.Abs(c.Top - label.Top)).First().Text = FileName
-                    buttons.First(Function(b) b.Text = "Save" OrElse b.Text = "Open").PerformClick()
+                    dialog.BeginInvoke(New Action(AddressOf buttons.First(Function(b) b.Text = "Save" OrElse b.Text = "Open").PerformClick))
             End Select
         Next
     End Sub
@@ -177,9 +179,11 @@ Public MustInherit Class AppTest
     Public Sub ClearStoredState()
         For Each folder In {Path.GetDirectoryName(SettingsFile),
                             Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "TotalBattle_MultiLogin"),
-                            Path.Combine(Environment.GetEnvironmentVariable("HOME"), ".mono", "registry")}
+                            Path.Combine(Environment.GetEnvironmentVariable("HOME"), ".mono", "registry"),
+                            TestFolder}
             If Directory.Exists(folder) Then Directory.Delete(folder, True)
         Next
+        Directory.CreateDirectory(TestFolder)
         Translations.SetLanguage("🇺🇸 English")
     End Sub
 

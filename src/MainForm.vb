@@ -65,16 +65,14 @@ Public Class MainForm
         End If
 
         Dim update As UpdateChecker.UpdateInfo = info.Value
+        Dim changes As String = Translations.T("changes") & ":" & vbCrLf & update.ReleaseNotes & vbCrLf & vbCrLf
         Dim question As String
         If update.IsCritical Then
             question = Translations.T("msg_critical_update", {update.Version}) & vbCrLf & vbCrLf &
-                       Translations.T("msg_security_fixes") & vbCrLf & vbCrLf &
-                       Translations.T("changes") & ":" & vbCrLf & update.ReleaseNotes & vbCrLf & vbCrLf &
-                       Translations.T("msg_install_now")
+                       Translations.T("msg_security_fixes") & vbCrLf & vbCrLf & changes & Translations.T("msg_install_now")
         Else
             question = Translations.T("msg_update_available", {update.Version}) & vbCrLf & vbCrLf &
-                       Translations.T("changes") & ":" & vbCrLf & update.ReleaseNotes & vbCrLf & vbCrLf &
-                       Translations.T("msg_update_now")
+                       changes & Translations.T("msg_update_now")
         End If
 
         If MessageBox.Show(Me, question,

@@ -52,10 +52,19 @@ Public Class MainForm
 
     ''' <summary>
     ''' Offers a newer version and, on Yes, downloads it with a progress dialog and starts its
-    ''' installer. "No update" is reported only when asked for, so the check at start stays quiet.
+    ''' installer; Cancel or closing the progress dialog stops the download. "No update" and a
+    ''' failed check are reported only when asked for, so the check at start stays quiet.
     ''' </summary>
     Private Async Function RunUpdateCheckAsync(reportNoUpdate As Boolean) As Task
-        Dim info As UpdateChecker.UpdateInfo? = Await UpdateChecker.CheckForUpdateAsync()
+        Dim info As UpdateChecker.UpdateInfo?
+        Try
+            info = Await UpdateChecker.CheckForUpdateAsync()
+        Catch ex As Exception
+            If reportNoUpdate Then
+                MessageBox.Show(Me, ex.Message, Translations.T("title_error"), MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End If
+            Return
+        End Try
         If Not info.HasValue Then
             If reportNoUpdate Then
                 MessageBox.Show(Me, Translations.T("msg_no_update"), Translations.T("title_no_update"),
@@ -88,6 +97,7 @@ Public Class MainForm
                 progressDialog.Show(Me)
                 setupPath = Await UpdateChecker.DownloadUpdateAsync(update,
                     Sub(percent)
+                        If progressDialog.DialogResult = DialogResult.Cancel OrElse progressDialog.IsDisposed Then Throw New OperationCanceledException()
                         progressDialog.SetProgress(percent)
                         progressDialog.SetStatus($"{Translations.T("downloaded")}: {percent} %")
                     End Sub)

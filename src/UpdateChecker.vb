@@ -20,8 +20,8 @@ Public Class UpdateChecker
     End Structure
 
     ''' <summary>
-    ''' Returns Nothing both when no newer version exists and on any network, parse or
-    ''' version-format failure, so callers cannot tell these apart.
+    ''' Returns Nothing when no newer version exists; any network, parse or version-format failure
+    ''' is thrown as "Update check failed: ...".
     ''' </summary>
     Public Shared Async Function CheckForUpdateAsync() As Task(Of UpdateInfo?)
         Try
@@ -41,7 +41,7 @@ Public Class UpdateChecker
 
             Return Nothing
         Catch ex As Exception
-            Return Nothing
+            Throw New Exception($"{Translations.T("msg_update_failed", Nothing)}: {ex.Message}")
         End Try
     End Function
 

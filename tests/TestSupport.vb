@@ -34,9 +34,9 @@ Public Module TestSupport
         Return server
     End Function
 
-    ''' <summary>Publishes a new file of 100,000 bytes as the given version.</summary>
-    Public Function PublishUpdate(version As String, Optional arguments As String = "") As StubServer
-        File.WriteAllBytes(PublishedFile, Enumerable.Range(0, 100000).Select(Function(i) CByte(i Mod 251)).ToArray())
+    ''' <summary>Publishes a new file of size bytes as the given version.</summary>
+    Public Function PublishUpdate(version As String, Optional arguments As String = "", Optional size As Integer = 100000) As StubServer
+        File.WriteAllBytes(PublishedFile, Enumerable.Range(0, size).Select(Function(i) CByte(i Mod 251)).ToArray())
         Return StartStub("update_server.py", UpdatePort, $"--version {version} --file ""{PublishedFile}"" {arguments}")
     End Function
 

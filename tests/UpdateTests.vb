@@ -40,7 +40,7 @@ Public Class UpdateTests
     End Sub
 
     <Test>
-    Public Sub MainWindowOffersAnUpdateAtStartAndReportsNoneFromItsMenu()
+    Public Sub MainWindowOffersAnUpdateAtStartAndReportsNoneOrAFailedCheckFromItsMenu()
         SettingsStorage.Save(New LoginSettings With {.CheckForUpdatesOnStartup = True})
         Using dialogs As New Dialogs With {.Answer = "No"}, server = PublishUpdate("1.0.1", "--critical --notes Faster"), main = OpenMainWindow(4)
             WaitFor(Function() dialogs.Messages.Count = 1)
@@ -51,6 +51,29 @@ Public Class UpdateTests
             main.MainMenuStrip.Items("CheckUpdate").PerformClick()
             WaitFor(Function() dialogs.Messages.Count = 1)
             Assert.That(dialogs.Messages, [Is].EqualTo({"No Update: You have the latest version."}))
+        End Using
+        ' No update server: the check at start stays quiet, the one from the menu reports the failure.
+        Using dialogs As New Dialogs(), main = OpenMainWindow(4)
+            main.MainMenuStrip.Items("CheckUpdate").PerformClick()
+            WaitFor(Function() dialogs.Messages.Count = 1)
+            Assert.That(dialogs.Messages(0), Does.StartWith("Error: Update check failed: "))
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub CancelInTheProgressDialogStopsTheDownloadAndStartsNoInstaller()
+        Using dialogs As New Dialogs With {.Answer = "Yes"}, server = PublishUpdate("1.0.1", size:=2000000), canceller As New Timer With {.Interval = 20}
+            AddHandler canceller.Tick,
+                Sub()
+                    For Each progress In Application.OpenForms.OfType(Of ProgressDialog)().ToList()
+                        progress.Controls.OfType(Of Button)().Single().PerformClick()
+                    Next
+                End Sub
+            canceller.Start()
+            Using main = OpenMainWindow(4)
+                WaitFor(Function() dialogs.Messages.Count >= 2)
+            End Using
+            Assert.That(dialogs.Messages(1), [Is].EqualTo("Error: Update check failed: The operation was canceled."))
         End Using
     End Sub
 End Class

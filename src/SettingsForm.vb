@@ -76,7 +76,7 @@ Public Class SettingsForm
             {
             .Name = $"grpAccount{index + 1}",
             .Text = If(isVisible, $"Browser {index + 1}", $"Browser {index + 1} - nicht in Ihrer Lizenz enthalten"),
-            .Location = New Point(6 + (col * 350), 6 + (row * 117)),
+            .Location = New Point(6 + (col * (BOX_WIDTH + BOX_GAP_X)), 6 + (row * (BOX_HEIGHT + BOX_GAP_Y))),
             .Size = New Size(BOX_WIDTH, BOX_HEIGHT),
             .Enabled = isVisible,
             .ForeColor = If(isVisible, SystemColors.ControlText, Color.Gray)
@@ -148,7 +148,7 @@ Public Class SettingsForm
             Next
 
             pnlAccounts.ResumeLayout()
-            Console.WriteLine($"Account-Controls erzeugt: {BOX_GAP_X}")
+            Console.WriteLine($"Account-Controls erzeugt: {grpAccounts.Length}")
 
         Catch ex As Exception
             ' If building stops partway, later slots in the arrays stay Nothing.
@@ -257,7 +257,7 @@ Public Class SettingsForm
                     End If
 
                     MessageBox.Show(Translations.T("export_success", Nothing) & vbNewLine & vbNewLine &
-                          $"📁 Accounts ({accountsWithData.Count}/{BOX_GAP_X}):" & vbNewLine &
+                          $"📁 Accounts ({accountsWithData.Count}/{settings.Accounts.Count}):" & vbNewLine &
                           accountListText & vbNewLine &
                           $"🌍 Sprache: {settings.SelectedLanguage}" & vbNewLine &
                           $"🔍 Zoom: {CInt(settings.DefaultZoomLevel * 100)}%" & vbNewLine &

@@ -69,17 +69,17 @@ Public Class SettingsForm
                 ' Boxes at or above MaxAccounts are still built but disabled and greyed. All ten
                 ' slots therefore always exist, so the fixed 0 to 9 loops in export, import and
                 ' save never hit a missing text box.
-                Dim isVisible As Boolean = index < MaxAccounts
+                Dim isLicensed As Boolean = index < MaxAccounts
 
 
                 Dim grpAccount As New GroupBox() With
             {
             .Name = $"grpAccount{index + 1}",
-            .Text = If(isVisible, $"Browser {index + 1}", $"Browser {index + 1} - nicht in Ihrer Lizenz enthalten"),
+            .Text = If(isLicensed, $"Browser {index + 1}", $"Browser {index + 1} - nicht in Ihrer Lizenz enthalten"),
             .Location = New Point(6 + (col * (BOX_WIDTH + BOX_GAP_X)), 6 + (row * (BOX_HEIGHT + BOX_GAP_Y))),
             .Size = New Size(BOX_WIDTH, BOX_HEIGHT),
-            .Enabled = isVisible,
-            .ForeColor = If(isVisible, SystemColors.ControlText, Color.Gray)
+            .Enabled = isLicensed,
+            .ForeColor = If(isLicensed, SystemColors.ControlText, Color.Gray)
         }
 
 

@@ -44,8 +44,8 @@ Partial Class SettingsForm
         txtLizMail = New Label()
         txtLizValid = New Label()
         txtLizstatus = New Label()
-        lb100 = New Label()
-        lb17 = New Label()
+        lblKey = New Label()
+        lblMail = New Label()
         Label12 = New Label()
         Label11 = New Label()
         btnLicenseInfo = New Button()
@@ -248,8 +248,8 @@ Partial Class SettingsForm
         GroupBox8.Controls.Add(txtLizMail)
         GroupBox8.Controls.Add(txtLizValid)
         GroupBox8.Controls.Add(txtLizstatus)
-        GroupBox8.Controls.Add(lb100)
-        GroupBox8.Controls.Add(lb17)
+        GroupBox8.Controls.Add(lblKey)
+        GroupBox8.Controls.Add(lblMail)
         GroupBox8.Controls.Add(Label12)
         GroupBox8.Controls.Add(Label11)
         GroupBox8.Controls.Add(btnLicenseInfo)
@@ -296,23 +296,23 @@ Partial Class SettingsForm
         txtLizstatus.TabIndex = 20
         txtLizstatus.Text = "............"
         ' 
-        ' lb100
+        ' lblKey
         ' 
-        lb100.AutoSize = True
-        lb100.Location = New Point(31, 135)
-        lb100.Name = "lb100"
-        lb100.Size = New Size(28, 15)
-        lb100.TabIndex = 19
-        lb100.Text = "key:"
+        lblKey.AutoSize = True
+        lblKey.Location = New Point(31, 135)
+        lblKey.Name = "lblKey"
+        lblKey.Size = New Size(28, 15)
+        lblKey.TabIndex = 19
+        lblKey.Text = "key:"
         ' 
-        ' lb17
+        ' lblMail
         ' 
-        lb17.AutoSize = True
-        lb17.Location = New Point(31, 114)
-        lb17.Name = "lb17"
-        lb17.Size = New Size(33, 15)
-        lb17.TabIndex = 18
-        lb17.Text = "Mail:"
+        lblMail.AutoSize = True
+        lblMail.Location = New Point(31, 114)
+        lblMail.Name = "lblMail"
+        lblMail.Size = New Size(33, 15)
+        lblMail.TabIndex = 18
+        lblMail.Text = "Mail:"
         ' 
         ' Label12
         ' 
@@ -442,8 +442,8 @@ Partial Class SettingsForm
     Friend WithEvents GroupBox7 As GroupBox
     Friend WithEvents btnLicenseInfo As Button
     Friend WithEvents Label11 As Label
-    Friend WithEvents lb100 As Label
-    Friend WithEvents lb17 As Label
+    Friend WithEvents lblKey As Label
+    Friend WithEvents lblMail As Label
     Friend WithEvents Label12 As Label
     Friend WithEvents txtLizKey As Label
     Friend WithEvents txtLizMail As Label

@@ -231,11 +231,11 @@ Public Class SettingsForm
                     End Try
 
                     ' Als JSON speichern
-                    Dim options As New System.Text.Json.JsonSerializerOptions With {
+                    Dim options As New JsonSerializerOptions With {
                     .WriteIndented = True
                 }
 
-                    Dim json As String = System.Text.Json.JsonSerializer.Serialize(settings, options)
+                    Dim json As String = JsonSerializer.Serialize(settings, options)
                     File.WriteAllText(sfd.FileName, json)
 
                     ' Zähle nur Accounts mit Inhalt
@@ -289,11 +289,11 @@ Public Class SettingsForm
                     ' outer Catch and nothing is changed.
                     Try
                         ' Versuche als LoginSettings (neues Format)
-                        importedSettings = System.Text.Json.JsonSerializer.Deserialize(Of LoginSettings)(json)
+                        importedSettings = JsonSerializer.Deserialize(Of LoginSettings)(json)
                     Catch
                         ' Fallback für altes Format (nur List(Of Account))
                         Console.WriteLine("Altes Format erkannt, konvertiere...")
-                        Dim importedAccounts As List(Of Account) = System.Text.Json.JsonSerializer.Deserialize(Of List(Of Account))(json)
+                        Dim importedAccounts As List(Of Account) = JsonSerializer.Deserialize(Of List(Of Account))(json)
                         importedSettings = New LoginSettings()
                         importedSettings.Accounts.Clear()
                         For Each acc In importedAccounts
